@@ -1,0 +1,60 @@
+Partial Class Profinet
+    Inherits System.Windows.Forms.UserControl
+
+    Friend WithEvents NameSec As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents BadCount As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents DataGridView2 As System.Windows.Forms.DataGridView
+    Friend WithEvents GoodCount As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel2 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Good As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Bad As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents TagCount As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents QueryBytCount As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
+    Friend WithEvents SplitContainer1 As System.Windows.Forms.SplitContainer
+    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
+    Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents NameAc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CycleAc As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CycleSec As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents DeleteGroup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Connect As System.Windows.Forms.ToolStripButton
+    Friend WithEvents NewButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents DisConnect As System.Windows.Forms.ToolStripButton
+    Friend WithEvents OpenButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
+    Friend WithEvents SaveButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SaveAs As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AddGroup As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ReStart As System.Windows.Forms.Timer
+    Friend WithEvents CutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DataGridMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Insert As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Group As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupMenu As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Network As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PokeTcp As System.Windows.Forms.Timer
+    Friend WithEvents Column8 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column6 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column7 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewComboBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn4 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column9 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column10 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column11 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column12 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column13 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column15 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Column1 As System.Windows.Forms.DataGridViewTextBoxColumn
+
+End Class
