@@ -58,6 +58,21 @@ Partial Public Class Profinet
         End If
 
     End Sub
+    Private Sub NetPropertDoldur()
+        Dim NetPro() As String
+        ' The root node text is "Name,Ip,Port,Poll,Slot,Timeout". A field that does not convert
+        ' leaves its value as it was; four fields give slot 1 and time-out 5000, as above.
+        On Error Resume Next
+        NetPro = Split(TreeView1.Nodes.Item(0).Text, ",")
+        PlcName = NetPro(0)
+        PlcIpAddress = NetPro(1)
+        PlcPortAddress = NetPro(2)
+        PollTime = NetPro(3)
+        CpuSlot = 1
+        TimeOutTime = 5000
+        If NetPro.Length > 4 Then CpuSlot = NetPro(4)
+        If NetPro.Length > 5 Then TimeOutTime = NetPro(5)
+    End Sub
     Private Sub AddGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddGroup.Click
         ' Each new group starts at cycle 1.
         TreeView1.Nodes(0).Nodes.Add(GroupNameBul() & "'Cycle 1")
@@ -216,7 +231,7 @@ nodebul:
         Next
         Return True
 hata:
-        str = Mid(str, Sayac, 1) & " Illegal Character" : RaiseEvent GenericErr(Me, str) : Return False
+        str = Mid(str, Sayac, 1) & " Illegal Character" : RaiseEvent GenericErr_(Me, str) : Return False
     End Function
     Function integer_kontrol(ByVal tip As String, ByVal textt As String)
         Dim Low_, Hig_ As String

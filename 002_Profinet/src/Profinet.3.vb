@@ -155,6 +155,24 @@ Partial Public Class Profinet
         End If
     End Sub
     ''' <summary>
+    ''' Maps each DataGridView2 row to the DataGridView1 row that shows the same tag name, -1 where
+    ''' none does.
+    ''' </summary>
+    Private Sub SenkronYap()
+        SenkronBlok = True
+        ReDim Senkron(DataGridView2.RowCount - 1)
+        For x As Integer = 0 To DataGridView2.RowCount - 1
+            Senkron(x) = -1
+            For y As Integer = 0 To DataGridView1.RowCount - 1
+                If DataGridView1.Rows(y).Cells(1).Value = DataGridView2.Rows(x).Cells(4).Value Then
+                    Senkron(x) = y
+                    Exit For
+                End If
+            Next
+        Next
+        SenkronBlok = False
+    End Sub
+    ''' <summary>
     ''' Replaces the rows of GroupName in DataGridView2 with the contents of DataGridView1.
     ''' GroupName must contain an apostrophe, because the part after it is read as x1(1).
     ''' </summary>

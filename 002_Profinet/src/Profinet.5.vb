@@ -372,9 +372,9 @@ L4:
 L6:
     End Sub
     Private Sub SaveAs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAs.Click
-        ' An empty project tree raises GenericErr instead of opening the dialog.
+        ' An empty project tree raises GenericErr_ instead of opening the dialog.
         If Me.TreeView1.Nodes.Count = 0 Then
-            RaiseEvent GenericErr(Me, "Project is empty!")
+            RaiseEvent GenericErr_(Me, "Project is empty!")
         Else
             If Me.SaveFileDialog1.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
             ' FileName_ changes only after OK is pressed, and before Kaydet runs. Cancelling

@@ -174,6 +174,15 @@ eski:
 
     End Function
 
+    ''' <summary>
+    ''' Takes the decimal separator (Ayrac) and the time separator (AyracTime) from the current
+    ''' culture, for the value checks and the time texts.
+    ''' </summary>
+    Private Sub Acılıs()
+        Ayrac = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+        AyracTime = Globalization.CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator
+    End Sub
+
     Private Sub KayitGetir()
         Try
 

@@ -84,6 +84,9 @@ Partial Public Class Profinet
     ''' </summary>
     Dim profinet_device As New TcpClient
     Dim stream As NetworkStream
+    Dim Baglanti As IAsyncResult
+    Dim QueryTime As DateTime
+    Dim PduBoyu As Integer
     Dim HbError As Boolean
     'DataGridView2
     Public ConFault As Boolean
@@ -101,6 +104,7 @@ Partial Public Class Profinet
 
     Public Sub New()
         InitializeComponent()
+        Acılıs()
     End Sub
 
     'UserControl overrides dispose to clean up the component list.

@@ -186,10 +186,10 @@ Public Class Form1
             DataGridView1.Rows.Clear()
             ComboBox1.Items.Clear()
 
-            ' The tag array has 7 entries per tag in its first dimension, so Length / 7 is the tag
-            ' count. For example, 3 tags give Length 21 and x runs 0 to 2. Grid row x is tag x,
+            ' The tag array has 8 entries per tag in its first dimension, so Length / 8 is the tag
+            ' count. For example, 3 tags give Length 24 and x runs 0 to 2. Grid row x is tag x,
             ' which the TagId events and Value_(row) rely on.
-            For x As Integer = 0 To arry_.Length / 7 - 1
+            For x As Integer = 0 To arry_.Length / 8 - 1
                 ' Entries 1 to 6 fill the Group through ReadValue columns. Entry 0 is not shown,
                 ' and Write Value starts empty.
                 DataGridView1.Rows.Add(arry_(1, x), arry_(2, x), arry_(3, x), arry_(4, x), arry_(5, x), arry_(6, x))
