@@ -140,3 +140,25 @@ Public Class Plc
         If Not Node.HasExited Then [Stop]()
     End Sub
 End Class
+
+''' <summary>What a control raises: the last value of each tag, read and write errors, connection states.</summary>
+Public Class Events
+    Public ReadOnly Values As New Dictionary(Of UInteger, String)
+    Public ReadOnly ReadErrors As New List(Of UInteger)
+    Public ReadOnly SetErrors As New List(Of UInteger)
+    Public ReadOnly Connected As New List(Of Boolean)
+    Public TimeOuts As Integer
+
+    Public Sub New(ByVal P As Profinet.Profinet)
+        AddHandler P.ReadValue_, Sub(sender, TagId, Value) Values(TagId) = Value
+        AddHandler P.ReadErr_, Sub(sender, TagId) ReadErrors.Add(TagId)
+        AddHandler P.SetErr_, Sub(sender, TagId) SetErrors.Add(TagId)
+        AddHandler P.Connected_, Sub(sender, Status) Connected.Add(Status)
+        AddHandler P.TimeOut_, Sub(sender) TimeOuts += 1
+    End Sub
+
+    ''' <summary>Waits until tag TagId is read as Value.</summary>
+    Public Function Reads(ByVal TagId As UInteger, ByVal Value As String) As Boolean
+        Return Pump(Function() Values.ContainsKey(TagId) AndAlso Values(TagId) = Value)
+    End Function
+End Class

@@ -1,0 +1,160 @@
+' Connect, poll and write, against the PLC stand-in (stubs/plc) on 127.0.0.1.
+Public Class PlcTests
+    Private Const G1 As String = "Group 1'Cycle 1"
+
+    <Fact>
+    Public Sub ConnectReadsEachTypeAndLaterValuesArrive()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Plc.SetBytes("DB1 0 05")
+            Plc.SetBytes("DB1 2 04D2")
+            Plc.SetBytes("DB1 4 40490FDB")
+            Plc.SetBytes("DB1 8 0001E240")
+            Plc.SetBytes("DB1 12 4142433132")
+            Plc.SetBytes("DB1 17 20000007")
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, Tag(G1, "DB1.DBX 0.0", "Run", "Boolean", "1"), Tag(G1, "DB1.DBX 0.1", "Stop", "Boolean", "1"),
+                                          Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"), Tag(G1, "DB1.DBD 4", "Total", "Floatpoint", "4"),
+                                          Tag(G1, "DB1.DBD 8", "Elapsed", "Time", "4"), Tag(G1, "DB1.DBB 12", "Name", "String", "5"),
+                                          Tag(G1, "DB1.DBW 17", "Day", "Date", "2"), Tag(G1, "DB1.DBW 19", "Count", "Signed int16", "2"))
+            Form.Button24.PerformClick()
+
+            Dim Expected() As String = {"True", "False", "1234", CStr(3.1415927F), "0:0:2:3.456", "ABC12", #1/1/1990#.AddDays(8192).ToShortDateString, "7"}
+            Assert.True(Pump(Function() Seen.Values.Count = 8))
+            Assert.Equal(Expected, Enumerable.Range(0, 8).Select(Function(i) Seen.Values(i)))
+            Assert.Equal({True}, Seen.Connected)
+            Assert.Equal(Expected, P.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value))
+            Assert.Equal(Expected, Form.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(5).Value))
+            Assert.Equal("True", Form.TextBox1.Text)
+
+            Plc.SetBytes("DB1 2 0929")
+            Assert.True(Seen.Reads(2, "2345"))
+            Assert.Equal("2345", P.DataGridView1.Rows(2).Cells(3).Value)
+            Form.Button25.PerformClick()
+            Assert.Equal({True, False}, Seen.Connected)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WritesThroughValueAndTheGridReachThePlcAndReadBack()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            Dim Day As String = #5/17/2020#.ToShortDateString
+            ' Each type, the text Value_ is given and the text read back.
+            Dim Writes(,) As String = {{"DB1.DBX 0.1", "Boolean", "1", "True"}, {"DB1.DBB 1", "Signed int8", "-5", "-5"},
+                                       {"DB1.DBW 2", "Signed int16", "-1234", "-1234"}, {"DB1.DBW 4", "Counter", "123", "123"},
+                                       {"DB1.DBW 6", "Simatic Time", "0:1:40", "0:1:40.0"}, {"DB1.DBD 8", "Signed int32", "-100000", "-100000"},
+                                       {"DB1.DBD 12", "Floatpoint", "2.5", CStr(2.5F)}, {"DB1.DBD 16", "Time", "-1:2:3:4.5", "-1:2:3:4.5"},
+                                       {"DB1.DBD 20", "Time Of Day", "12:34:56.789", "12:34:56.789"}, {"DB1.DBW 24", "Date", Day, Day},
+                                       {"DB1.DBB 26", "String", "HI", "HI"}, {"DB1.DBB 30", "Usigned int8", "0", "200"}}
+            Dim Lines As New List(Of String) From {"B¶" & G1}
+            For i As Integer = 0 To Writes.GetLength(0) - 1
+                Lines.Add(Tag(G1, Writes(i, 0), "T" & i, Writes(i, 1), If(Writes(i, 1) = "String", "4", "")))
+            Next
+            Plc.SetBytes("DB1 0 01")
+            P.LoadSettings_ = ProjectFile(Plc.Port, Lines.ToArray)
+            P.Connect.PerformClick()
+            Assert.True(Pump(Function() Seen.Values.Count = Writes.GetLength(0)))
+
+            For i As Integer = 0 To Writes.GetLength(0) - 2
+                P.Value_(i) = Writes(i, 2)
+            Next
+            ' The last one as a user types it into the Write Value column.
+            EditCell(P, 4, 11, "200")
+            For i As Integer = 0 To Writes.GetLength(0) - 1
+                Assert.True(Seen.Reads(i, Writes(i, 3)), Writes(i, 1) & " read back as " & Seen.Values(i))
+            Next
+            Assert.Equal("True", Seen.Values(0))
+            Assert.Empty(Seen.SetErrors)
+            Assert.True(Plc.Printed("Write request"))
+            P.DisConnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TagInAMissingDbGetsReadErrWhileTheOthersAreRead()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, "B¶Group 2'Cycle 1", Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"),
+                                          Tag("Group 2'Cycle 1", "DB9.DBW 0", "Missing", "Usigned int16", "2"))
+            ' Only Group 1 is on screen, so the refused tag has no row there.
+            ClickNode(P, P.TreeView1.Nodes(0).Nodes(0))
+            P.Connect.PerformClick()
+            Assert.True(Pump(Function() Seen.ReadErrors.Contains(1)))
+            Plc.SetBytes("DB1 2 0010")
+            Assert.True(Seen.Reads(0, "16"))
+            Assert.Equal("16", P.DataGridView1.Rows(0).Cells(3).Value)
+            Assert.Equal({True}, Seen.Connected)
+            P.DisConnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GroupsOfDifferentCyclesAreBothRead()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, "B¶Group 2'Cycle 3", "B¶Group 3'Cycle 1", Tag(G1, "DB1.DBW 0", "A", "Usigned int16", "2"),
+                                          Tag("Group 2'Cycle 3", "MW 10", "B", "Usigned int16", "2"), Tag("Group 3'Cycle 1", "QB 3", "C", "Usigned int8", "1"))
+            P.Connect.PerformClick()
+            Plc.SetBytes("DB1 0 0001")
+            Plc.SetBytes("M 10 0002")
+            Plc.SetBytes("Q 3 03")
+            Assert.True(Seen.Reads(0, "1") And Seen.Reads(1, "2") And Seen.Reads(2, "3"))
+            P.DisConnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LostPlcTurnsTheStationSalmonAndAutoStartReconnects()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, Tag(G1, "DB1.DBW 0", "A", "Usigned int16", "2"))
+            Form.Button10.PerformClick()
+            Assert.True(P.AutoStart_)
+            P.Connect.PerformClick()
+            Assert.True(Pump(Function() Seen.Connected.Contains(True)))
+
+            Plc.Stop()
+            Assert.True(Pump(Function() Seen.Connected.Contains(False)))
+            Assert.Equal(Color.Salmon, P.TreeView1.Nodes(0).BackColor)
+            Assert.Equal({"Station 1"}, P.PlcErrorList_())
+
+            Plc.Start()
+            Assert.True(Pump(Function() Seen.Connected.Last))
+            Assert.Equal(Color.White, P.TreeView1.Nodes(0).BackColor)
+            Form.Button10.PerformClick()
+            P.DisConnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DemoLimitRaisesTimeOutAndDisconnectsAndAWrongKeyChangesNothing()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, Tag(G1, "DB1.DBW 0", "A", "Usigned int16", "2"))
+            P.AutoStart_ = True
+            P.Licence_("Owner") = "123-456-789"
+            P.Connect.PerformClick()
+            Assert.True(Pump(Function() Seen.Connected.Contains(True)))
+
+            ' The counter as an hour of polls at 50 ms leaves it.
+            Dim Counter As Reflection.FieldInfo = GetType(Profinet.Profinet).GetField("TimeOutCnt", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Assert.NotEqual(-1, Counter.GetValue(P))
+            Counter.SetValue(P, 72000)
+            Dim Box As Boolean
+            WithDialog(Sub() Pump(Function() Seen.TimeOuts = 1), Sub(Dialog)
+                                                                   Box = True
+                                                                   Dialog.Close()
+                                                               End Sub)
+            Assert.True(Box)
+            Assert.Equal({True, False}, Seen.Connected)
+            Assert.False(P.AutoStart_)
+            Assert.False(P.Connect_)
+        End Using
+    End Sub
+End Class
