@@ -348,18 +348,7 @@ L4:
             For Error_Row = 0 To DataGridView2.RowCount - 1
                 If DataGridView2.Rows(Error_Row).Cells(4).Value = Me.DataGridView1.Rows(row).Cells(1).Value Then
                     If yaz_var = True Then
-                        ' A write slot is taken from YazSıra onward only once per DataGridView2
-                        ' row. The loop stops at the first free slot even if the row is already
-                        ' queued.
-                        For Error_Col = YazSıra To YazVar.Length - 2
-                            If YazVar(Error_Col) = False Then
-                                If Array.IndexOf(YazRowNo, Error_Row) = -1 Then
-                                    YazRowNo(Error_Col) = Error_Row
-                                    YazVar(Error_Col) = True
-                                End If
-                                Exit For
-                            End If
-                        Next
+                        YazYerBul(Error_Row)
                     End If
                     ' The value and its error text are copied to the live list even when the value
                     ' was rejected.

@@ -500,17 +500,7 @@ eski:
                 End If
             End If
 
-            ' A tag already in the queue is not added again. If its only slot is the one at
-            ' YazSıra, it gets a second slot unless a later slot already holds it.
-            Dim io As Integer = Array.IndexOf(YazRowNo, TagId)
-            If io = -1 Then
-                YazYerBul(TagId)
-            ElseIf io = YazSıra Then
-                If (io + 1) < YazRowNo.Length Then
-                    io = Array.IndexOf(YazRowNo, TagId, io + 1)
-                    If io = -1 Then YazYerBul(TagId)
-                End If
-            End If
+            YazYerBul(TagId)
 
             ' A long interval is cut to 1000 so the queued write is not held back by it.
             If PokeTcp.Interval >= 5000 Then PokeTcp.Interval = 1000
@@ -523,11 +513,18 @@ SetHata:
     End Property
 
     ''' <summary>
-    ''' Looks for the first free slot from YazSıra on, then from the start. If every slot is taken,
-    ''' the tag is not queued and no error is raised.
+    ''' Queues a write of TagId, for Value_ and the grid's Write Value column alike. A tag already
+    ''' in the queue is not added again. If its only slot is the one at YazSıra, whose write may be
+    ''' under way, it gets a second slot unless a later slot already holds it. Then looks for the
+    ''' first free slot from YazSıra on, then from the start. If every slot is taken, the tag is not
+    ''' queued and no error is raised.
     ''' </summary>
     Sub YazYerBul(ByVal TagId As Integer)
         Dim I As Integer
+
+        I = Array.IndexOf(YazRowNo, TagId)
+        If I = YazSıra AndAlso (I + 1) < YazRowNo.Length Then I = Array.IndexOf(YazRowNo, TagId, I + 1)
+        If I > -1 Then Exit Sub
 
         I = Array.IndexOf(YazVar, False, YazSıra)
         If I > -1 Then

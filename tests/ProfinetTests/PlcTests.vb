@@ -60,14 +60,35 @@ Public Class PlcTests
             For i As Integer = 0 To Writes.GetLength(0) - 2
                 P.Value_(i) = Writes(i, 2)
             Next
-            ' The last one as a user types it into the Write Value column.
-            EditCell(P, 4, 11, "200")
+            ' The last one as a user types it into the Write Value column, more times than there are tags.
+            For v As Integer = 200 - Writes.GetLength(0) To 200
+                EditCell(P, 4, 11, v)
+                Assert.True(Seen.Reads(11, v), "grid write " & v & " read back as " & Seen.Values(11))
+            Next
             For i As Integer = 0 To Writes.GetLength(0) - 1
                 Assert.True(Seen.Reads(i, Writes(i, 3)), Writes(i, 1) & " read back as " & Seen.Values(i))
             Next
             Assert.Equal("True", Seen.Values(0))
             Assert.Empty(Seen.SetErrors)
             Assert.True(Plc.Printed("Write request"))
+            P.DisConnect.PerformClick()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridWriteTypedWhileTheLastIsUnderWayIsWrittenToo()
+        Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
+            Dim P As Profinet.Profinet = Form.Profinet1
+            Dim Seen As New Events(P)
+            P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"))
+            ' A poll a second apart leaves the first write's answer unread while the second is typed.
+            P.PollInterval_ = 1000
+            P.Connect.PerformClick()
+            Assert.True(Seen.Reads(0, "0"))
+            EditCell(P, 4, 0, "11")
+            Assert.True(Pump(Function() Plc.Printed("Write request")))
+            EditCell(P, 4, 0, "12")
+            Assert.True(Seen.Reads(0, "12"), "read back as " & Seen.Values(0))
             P.DisConnect.PerformClick()
         End Using
     End Sub
