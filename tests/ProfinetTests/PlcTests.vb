@@ -94,16 +94,19 @@ Public Class PlcTests
     End Sub
 
     <Fact>
-    Public Sub TagInAMissingDbGetsReadErrWhileTheOthersAreRead()
+    Public Sub TagInAMissingDbOrWithNoAddressGetsReadErrWhileTheOthersAreRead()
         Using Plc As New Plc("1"), Form As ProfinetExample2005.Form1 = ShowForm1()
             Dim P As Profinet.Profinet = Form.Profinet1
             Dim Seen As New Events(P)
             P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, "B¶Group 2'Cycle 1", Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"),
                                           Tag("Group 2'Cycle 1", "DB9.DBW 0", "Missing", "Usigned int16", "2"))
-            ' Only Group 1 is on screen, so the refused tag has no row there.
+            ' Only Group 1 is on screen, so the tag in DB9 has no row there; Insert leaves an empty
+            ' row after Speed.
             ClickNode(P, P.TreeView1.Nodes(0).Nodes(0))
+            P.DataGridView1.CurrentCell = P.DataGridView1.Rows(1).Cells(0)
+            P.Insert.PerformClick()
             P.Connect.PerformClick()
-            Assert.True(Pump(Function() Seen.ReadErrors.Contains(1)))
+            Assert.True(Pump(Function() Seen.ReadErrors.Contains(1) AndAlso Seen.ReadErrors.Contains(2)))
             Plc.SetBytes("DB1 2 0010")
             Assert.True(Seen.Reads(0, "16"))
             Assert.Equal("16", P.DataGridView1.Rows(0).Cells(3).Value)
