@@ -99,6 +99,7 @@ Public Class PlcTests
             Dim P As Profinet.Profinet = Form.Profinet1
             Dim Seen As New Events(P)
             P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, "B¶Group 2'Cycle 1", Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"),
+                                          Tag(G1, "MW X", "Word", "Usigned int16", "2"), Tag(G1, "DBX.DBW 2", "Db", "Usigned int16", "2"),
                                           Tag("Group 2'Cycle 1", "DB9.DBW 0", "Missing", "Usigned int16", "2"))
             ' Only Group 1 is on screen, so the tag in DB9 has no row there; Insert leaves an empty
             ' row after Speed.
@@ -106,7 +107,7 @@ Public Class PlcTests
             P.DataGridView1.CurrentCell = P.DataGridView1.Rows(1).Cells(0)
             P.Insert.PerformClick()
             P.Connect.PerformClick()
-            Assert.True(Pump(Function() Seen.ReadErrors.Contains(1) AndAlso Seen.ReadErrors.Contains(2)))
+            Assert.True(Pump(Function() {1, 2, 3, 4}.All(Function(r) Seen.ReadErrors.Contains(r))))
             Plc.SetBytes("DB1 2 0010")
             Assert.True(Seen.Reads(0, "16"))
             Assert.Equal("16", P.DataGridView1.Rows(0).Cells(3).Value)
