@@ -60,11 +60,13 @@ Partial Public Class Profinet
             ' "M 10.3" gives M,10,3; "MW 100" gives MW,100; "DB1.DBX 4.2" gives DB1,DBX,4,2.
             Dim Par() As String = Split(Replace(DataGridView2.Rows(x).Cells(3).Value, " ", "."), ".")
             Dim k As Integer = IIf(Mid(Par(0), 1, 2) = "DB", 1, 0)
-            ' An address with too few parts (an empty row, "DB1", "MW") or with a DB number, byte or bit
-            ' that isn't a number ("MW x", "DBx.DBW 2") is read as "XY 1": the PLC refuses it, so its
-            ' row gets ReadErr_ while the others are read.
+            ' An address with too few parts (an empty row, "DB1", "MW"), with a DB number, byte or bit
+            ' that isn't a number ("MW x", "DBx.DBW 2"), or whose address or type HataKontrol flagged
+            ' ("M 5" as Boolean, "M 5.20", "MW 99999999999") is read as "XY 1.0": the PLC refuses it,
+            ' so its row gets ReadErr_ and a write to it SetErr_ while the others are read.
             If UBound(Par) <= k OrElse Not IsNumeric(Par(k + 1)) OrElse (k = 1 AndAlso Not IsNumeric(Mid(Par(0), 3))) OrElse
-               (Par.Length > k + 2 AndAlso Not IsNumeric(Par(Par.Length - 1))) Then Par = {"XY", "1"} : k = 0
+               (Par.Length > k + 2 AndAlso Not IsNumeric(Par(Par.Length - 1))) OrElse
+               DataGridView2.Rows(x).Cells(3).ErrorText & DataGridView2.Rows(x).Cells(5).ErrorText <> "" Then Par = {"XY", "1", "0"} : k = 0
             Select Case Mid(Par(k), 2 + k, 1)
                 Case "W" : DataGridView2.Rows(x).Cells(8).Value = 2
                 Case "D" : DataGridView2.Rows(x).Cells(8).Value = 4

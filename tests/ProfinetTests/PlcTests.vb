@@ -100,14 +100,18 @@ Public Class PlcTests
             Dim Seen As New Events(P)
             P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, "B¶Group 2'Cycle 1", Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"),
                                           Tag(G1, "MW X", "Word", "Usigned int16", "2"), Tag(G1, "DBX.DBW 2", "Db", "Usigned int16", "2"),
+                                          Tag(G1, "M 5", "", ""), Tag(G1, "MW 99999999999", "Big", "Usigned int16", "2"),
                                           Tag("Group 2'Cycle 1", "DB9.DBW 0", "Missing", "Usigned int16", "2"))
             ' Only Group 1 is on screen, so the tag in DB9 has no row there; Insert leaves an empty
-            ' row after Speed.
+            ' row after Speed, and "M 5" is filled as Boolean with no bit.
             ClickNode(P, P.TreeView1.Nodes(0).Nodes(0))
             P.DataGridView1.CurrentCell = P.DataGridView1.Rows(1).Cells(0)
             P.Insert.PerformClick()
             P.Connect.PerformClick()
-            Assert.True(Pump(Function() {1, 2, 3, 4}.All(Function(r) Seen.ReadErrors.Contains(r))))
+            Assert.True(Pump(Function() {1, 2, 3, 4, 5, 6}.All(Function(r) Seen.ReadErrors.Contains(r))))
+            Assert.Equal("Boolean", P.DataGridView1.Rows(4).Cells(2).Value)
+            P.Value_(4) = "True"
+            Assert.True(Pump(Function() Seen.SetErrors.Contains(4)))
             Plc.SetBytes("DB1 2 0010")
             Assert.True(Seen.Reads(0, "16"))
             Assert.Equal("16", P.DataGridView1.Rows(0).Cells(3).Value)
