@@ -101,7 +101,7 @@ Partial Public Class Profinet
         If integer_kontrol("Usigned int16", CycleSec.Text) = False Then
             CycleSec.BackColor = Color.Salmon : Exit Sub
         End If
-        ' The Enter path accepts 1 to 10000. The Validated handler below accepts 1 to 100.
+        ' The Enter path and the Validated handler below accept 1 to 10000, as GroupCycle_ does.
         If CDbl(CycleSec.Text) < 1 Or CDbl(CycleSec.Text) > 10000 Then
             CycleSec.BackColor = Color.Salmon : Exit Sub
         End If
@@ -117,7 +117,7 @@ Partial Public Class Profinet
         If integer_kontrol("Usigned int16", CycleSec.Text) = False Then
             CycleSec.BackColor = Color.Salmon : Exit Sub
         End If
-        If CDbl(CycleSec.Text) < 1 Or CDbl(CycleSec.Text) > 100 Then
+        If CDbl(CycleSec.Text) < 1 Or CDbl(CycleSec.Text) > 10000 Then
             CycleSec.BackColor = Color.Salmon : Exit Sub
         End If
         CycleSec.BackColor = Color.LightGreen
@@ -257,8 +257,8 @@ hata:
             Try
                 tod = CDate(textt)
                 ' Fields are not zero-padded, so 08:05:07 becomes 8, 5 and 7 joined by AyracTime,
-                ' followed by ".0".
-                Ret_Sayi = tod.Hour & AyracTime & tod.Minute & AyracTime & tod.Second & "." & Mid(tod.Millisecond.ToString, 1, 3)
+                ' followed by the milliseconds in three digits, ".000".
+                Ret_Sayi = tod.Hour & AyracTime & tod.Minute & AyracTime & tod.Second & "." & Mid(tod.Millisecond.ToString("000"), 1, 3)
                 Return True
             Catch ex As Exception
                 Return False
@@ -291,9 +291,9 @@ hata:
                     ayrac1 = Split(ayrac(3), ".")
                     time_ = CInt(time_ + CDbl(ayrac1(0)) * &H3E8)
                     If ayrac1.Length > 1 Then
-                        ' The part after the dot is added as a plain count of milliseconds, so 4.5
-                        ' adds 4005 and 4.500 adds 4500.
-                        time_ = CInt(time_ + CDbl(ayrac1(1)))
+                        ' The part after the dot is a fraction of a second, so 4.5 and 4.500 both
+                        ' add 4500 and 4.005 adds 4005.
+                        time_ = CInt(time_ + CDbl("0" & Me.Ayrac & ayrac1(1)) * 1000)
                     End If
                 End If
                 If negatif = False Then

@@ -54,12 +54,12 @@ Partial Public Class Profinet
                 ' Leftover milliseconds above 900 are carried into a whole second.
                 If TotalTime > 999 - 99 Then TotalTime = 0 : Seconds += 1
                 If Seconds > 59 Then Seconds = 0 : Minutes += 1
-                Ret_Sayi = Ret_Sayi & Minutes & AyracTime & Seconds & "." & TotalTime
+                Ret_Sayi = Ret_Sayi & Minutes & AyracTime & Seconds & "." & Format(TotalTime, "000")
                 Return True
             End If
 
-            ' Up to 994 ms, the whole value is shown after "0.".
-            Ret_Sayi = "0" & AyracTime & "0" & AyracTime & "0." & TotalTime
+            ' Up to 994 ms, the whole value is shown after "0." in three digits.
+            Ret_Sayi = "0" & AyracTime & "0" & AyracTime & "0." & Format(TotalTime, "000")
             Return True
         Catch ex As Exception
             Return False
@@ -84,7 +84,7 @@ Partial Public Class Profinet
         If (Seconds * 1000) + (Minutes * 60000) + (Hours * 3600000) > TotalMiliSec Then Seconds -= 1
         MiliSeconds = TotalMiliSec - (Seconds * 1000) - (Minutes * 60000) - (Hours * 3600000)
 
-        Return Hours & AyracTime & Minutes & AyracTime & Seconds & "." & MiliSeconds
+        Return Hours & AyracTime & Minutes & AyracTime & Seconds & "." & Format(MiliSeconds, "000")
     End Function
     ''' <summary>
     ''' Negative values are split on their magnitude and prefixed with "-".
@@ -108,10 +108,10 @@ Partial Public Class Profinet
 
         If SignDigit = False Then
 
-            Return Days & AyracTime & Hours & AyracTime & Minutes & AyracTime & Seconds & "." & MiliSeconds
+            Return Days & AyracTime & Hours & AyracTime & Minutes & AyracTime & Seconds & "." & Format(MiliSeconds, "000")
         Else
 
-            Return "-" & Days & AyracTime & Hours & AyracTime & Minutes & AyracTime & Seconds & "." & MiliSeconds
+            Return "-" & Days & AyracTime & Hours & AyracTime & Minutes & AyracTime & Seconds & "." & Format(MiliSeconds, "000")
         End If
 
     End Function

@@ -56,7 +56,9 @@ Partial Public Class Profinet
                 Me.DataGridView1.Rows(Error_Row).Cells(4).ErrorText = String.Empty
 
                 ' From here an exception while parsing an address jumps to L1 and marks it wrong.
-                ' For example, "M 5" with no bit part fails when reading name_control(1).
+                ' For example, "M 5" with no bit part fails when reading name_control(1). GoTo -1
+                ' first ends the error an earlier row jumped to L1 with, so this row's is caught too.
+                On Error GoTo -1
                 On Error GoTo L1
                 'Adres kontrol
                 Error_type = Me.DataGridView1.Rows(Error_Row).Cells(0).Value
@@ -275,7 +277,7 @@ L4:
                 ' negative lengths become 1, and Word and Dword fix the length at 2 and 4.
                 Select Case Ana_tip
                     Case "Byte"
-                        If Me.DataGridView1.Rows(Error_Row).Cells(5).Value.ToString = "" Then
+                        If Convert.ToString(Me.DataGridView1.Rows(Error_Row).Cells(5).Value) = "" Then
                             Me.DataGridView1.Rows(Error_Row).Cells(5).Value = 1
                         Else
                             If Not IsNumeric(Me.DataGridView1.Rows(Error_Row).Cells(5).Value) Then
@@ -296,13 +298,13 @@ L4:
 
                 ' Start and write values longer than the length in cell 5 are cut to it. For
                 ' example, "HELLO" with length 3 becomes "HEL".
-                If Me.DataGridView1.Rows(Error_Row).Cells(3).Value.ToString.Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
+                If Convert.ToString(Me.DataGridView1.Rows(Error_Row).Cells(3).Value).Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
                     Dim veri As String = Mid(Me.DataGridView1.Rows(Error_Row).Cells(3).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
                     Me.DataGridView1.Rows(Error_Row).Cells(3).Value = veri
                 End If
 
 
-                If Me.DataGridView1.Rows(Error_Row).Cells(4).Value.ToString.Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
+                If Convert.ToString(Me.DataGridView1.Rows(Error_Row).Cells(4).Value).Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
                     Dim veri As String = Mid(Me.DataGridView1.Rows(Error_Row).Cells(4).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
                     Me.DataGridView1.Rows(Error_Row).Cells(4).Value = veri
                 End If

@@ -192,7 +192,7 @@ eski:
             Acılıs()
 
             If My.Computer.FileSystem.FileExists(FileName_) Then
-                Dim reader As System.IO.StreamReader = GetStreamReader()
+                Using reader As System.IO.StreamReader = GetStreamReader()
                 Dim aCount = 0
                 Dim t = 0
 
@@ -279,6 +279,7 @@ eski:
                     If line2(0) = "A" Then
                         TreeView1.Nodes.Add(line2(1))
                         aCount = aCount + 1
+                        t = 0
                     End If
 
 
@@ -290,8 +291,8 @@ eski:
                     End If
 
                     If line2(0) = "C" Then
-                        ' C lines attach to a node found by the B counter t, so a C line must
-                        ' follow the B line it belongs to.
+                        ' C lines attach to a node found by the B counter t, which each A line
+                        ' starts again, so a C line must follow the B line it belongs to.
                         TreeView1.Nodes(aCount - 1).Nodes(t - 1).Nodes.Add(line2(1))
                     End If
 
@@ -351,7 +352,7 @@ eski:
                     End If
 
                 End While
-                reader.Close()
+                End Using
             End If
 
         Catch ex As Exception
@@ -471,14 +472,14 @@ eski:
             Return ""
         End Get
         Set(ByVal value As String)
+            If TagId > DataGridView2.RowCount - 1 Then
+                GoTo SetHata
+            End If
+
             ' When not connected, the current value in cell 6 is sent back through ReadValue_
             ' before SetErr_ is raised.
             If Connect_ = False Then
                 RaiseEvent ReadValue_(Me, TagId, DataGridView2.Rows(TagId).Cells(6).Value)
-                GoTo SetHata
-            End If
-
-            If TagId > DataGridView2.RowCount - 1 Then
                 GoTo SetHata
             End If
 

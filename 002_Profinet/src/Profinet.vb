@@ -412,6 +412,7 @@ L1:
                     ByteCounter += 1
                 End If
             ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "String" Then
+                ReadData = ""
                 If DataGridView2.Rows(RowNo_).Cells(8).Value = 4 Then
                     If Byt_Rcv(StartByte + ByteCounter) > 32 Then
                         ReadData = Chr(Byt_Rcv(StartByte + ByteCounter))

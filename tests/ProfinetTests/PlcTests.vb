@@ -11,17 +11,19 @@ Public Class PlcTests
             Plc.SetBytes("DB1 8 0001E240")
             Plc.SetBytes("DB1 12 4142433132")
             Plc.SetBytes("DB1 17 20000007")
+            Plc.SetBytes("DB1 21 2058595A")
             Dim P As Profinet.Profinet = Form.Profinet1
             Dim Seen As New Events(P)
             P.LoadSettings_ = ProjectFile(Plc.Port, "B¶" & G1, Tag(G1, "DB1.DBX 0.0", "Run", "Boolean", "1"), Tag(G1, "DB1.DBX 0.1", "Stop", "Boolean", "1"),
                                           Tag(G1, "DB1.DBW 2", "Speed", "Usigned int16", "2"), Tag(G1, "DB1.DBD 4", "Total", "Floatpoint", "4"),
                                           Tag(G1, "DB1.DBD 8", "Elapsed", "Time", "4"), Tag(G1, "DB1.DBB 12", "Name", "String", "5"),
-                                          Tag(G1, "DB1.DBW 17", "Day", "Date", "2"), Tag(G1, "DB1.DBW 19", "Count", "Signed int16", "2"))
+                                          Tag(G1, "DB1.DBW 17", "Day", "Date", "2"), Tag(G1, "DB1.DBW 19", "Count", "Signed int16", "2"),
+                                          Tag(G1, "DB1.DBD 21", "Code", "String", "4"))
             Form.Button24.PerformClick()
 
-            Dim Expected() As String = {"True", "False", "1234", CStr(3.1415927F), "0:0:2:3.456", "ABC12", #1/1/1990#.AddDays(8192).ToShortDateString, "7"}
-            Assert.True(Pump(Function() Seen.Values.Count = 8))
-            Assert.Equal(Expected, Enumerable.Range(0, 8).Select(Function(i) Seen.Values(i)))
+            Dim Expected() As String = {"True", "False", "1234", CStr(3.1415927F), "0:0:2:3.456", "ABC12", #1/1/1990#.AddDays(8192).ToShortDateString, "7", "XYZ"}
+            Assert.True(Pump(Function() Seen.Values.Count = 9))
+            Assert.Equal(Expected, Enumerable.Range(0, 9).Select(Function(i) Seen.Values(i)))
             Assert.Equal({True}, Seen.Connected)
             Assert.Equal(Expected, P.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(3).Value))
             Assert.Equal(Expected, Form.DataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(5).Value))
@@ -45,11 +47,13 @@ Public Class PlcTests
             Dim Writes(,) As String = {{"DB1.DBX 0.1", "Boolean", "1", "True"}, {"DB1.DBB 1", "Signed int8", "-5", "-5"},
                                        {"DB1.DBW 2", "Signed int16", "-1234", "-1234"}, {"DB1.DBW 4", "Counter", "123", "123"},
                                        {"DB1.DBW 6", "Simatic Time", "0:1:40", "0:1:40.0"}, {"DB1.DBD 8", "Signed int32", "-100000", "-100000"},
-                                       {"DB1.DBD 12", "Floatpoint", "2.5", CStr(2.5F)}, {"DB1.DBD 16", "Time", "-1:2:3:4.5", "-1:2:3:4.5"},
+                                       {"DB1.DBD 12", "Floatpoint", "2.5", CStr(2.5F)}, {"DB1.DBD 16", "Time", "-1:2:3:4.05", "-1:2:3:4.050"},
                                        {"DB1.DBD 20", "Time Of Day", "12:34:56.789", "12:34:56.789"}, {"DB1.DBW 24", "Date", Day, Day},
-                                       {"DB1.DBB 26", "String", "HI", "HI"}, {"DB1.DBB 30", "Usigned int8", "0", "200"}}
+                                       {"DB1.DBB 26", "String", "HI", "HI"}, {"DB1.DBD 32", "Time Of Day", "1:2:3.045", "1:2:3.045"},
+                                       {"DB1.DBW 36", "Simatic Time", "0:0:1.05", "0:0:1.050"}, {"DB1.DBB 30", "Usigned int8", "0", "200"}}
+            Dim Last As Integer = Writes.GetLength(0) - 1
             Dim Lines As New List(Of String) From {"B¶" & G1}
-            For i As Integer = 0 To Writes.GetLength(0) - 1
+            For i As Integer = 0 To Last
                 Lines.Add(Tag(G1, Writes(i, 0), "T" & i, Writes(i, 1), If(Writes(i, 1) = "String", "4", "")))
             Next
             Plc.SetBytes("DB1 0 01")
@@ -57,18 +61,19 @@ Public Class PlcTests
             P.Connect.PerformClick()
             Assert.True(Pump(Function() Seen.Values.Count = Writes.GetLength(0)))
 
-            For i As Integer = 0 To Writes.GetLength(0) - 2
+            For i As Integer = 0 To Last - 1
                 P.Value_(i) = Writes(i, 2)
             Next
             ' The last one as a user types it into the Write Value column, more times than there are tags.
-            For v As Integer = 200 - Writes.GetLength(0) To 200
-                EditCell(P, 4, 11, v)
-                Assert.True(Seen.Reads(11, v), "grid write " & v & " read back as " & Seen.Values(11))
+            For v As Integer = 199 - Last To 200
+                EditCell(P, 4, Last, v)
+                Assert.True(Seen.Reads(Last, v), "grid write " & v & " read back as " & Seen.Values(Last))
             Next
-            For i As Integer = 0 To Writes.GetLength(0) - 1
+            For i As Integer = 0 To Last
                 Assert.True(Seen.Reads(i, Writes(i, 3)), Writes(i, 1) & " read back as " & Seen.Values(i))
             Next
             Assert.Equal("True", Seen.Values(0))
+            Assert.Equal("1:2:3.045", P.DataGridView2.Rows(11).Cells(7).Value)
             Assert.Empty(Seen.SetErrors)
             Assert.True(Plc.Printed("Write request"))
             P.DisConnect.PerformClick()

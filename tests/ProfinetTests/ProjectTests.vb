@@ -81,6 +81,11 @@ Public Class ProjectTests
         Assert.Equal(", Illegal Character", Message)
         Assert.Equal("Motors'Cycle 5", Group(P, 0).Text)
 
+        ' A cycle that Enter takes is taken too when the box loses the focus.
+        P.CycleSec.Text = "500"
+        Raise(P.CycleSec, "OnValidated", EventArgs.Empty)
+        Assert.Equal("Motors'Cycle 500", Group(P, 0).Text)
+
         ClickNode(P, Group(P, 0), MouseButtons.Right)
         P.DeleteGroup.PerformClick()
         Assert.Equal({"Group 2'Cycle 1"}, P.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
@@ -129,6 +134,20 @@ Public Class ProjectTests
         Grid.Rows(5).Cells(2).Value = "Usigned int16"
         EditCell(P, 0, 5, "M 0.1")
         Assert.Equal("Wrong value type!", Grid.Rows(5).Cells(2).ErrorText)
+
+        ' A String row with no length, start or write value keeps its address and gets length 1.
+        Grid.Rows.Add()
+        Grid.Rows(6).Cells(1).Value = "Text"
+        Grid.Rows(6).Cells(2).Value = "String"
+        EditCell(P, 0, 6, "DB1.DBB 10")
+        Assert.Equal({"", "1"}, {Grid.Rows(6).Cells(0).ErrorText, CStr(Grid.Rows(6).Cells(5).Value)})
+
+        ' Two addresses that throw in one pass are both flagged.
+        Grid.Rows.Add()
+        Grid.Rows(7).Cells(0).Value = "M 5"
+        Grid.Rows.Add()
+        EditCell(P, 0, 8, "M 6")
+        Assert.Equal({"Wrong Adress!", "Wrong Adress!"}, {Grid.Rows(7).Cells(0).ErrorText, Grid.Rows(8).Cells(0).ErrorText})
     End Sub
 
     <Fact>
@@ -180,6 +199,11 @@ Public Class ProjectTests
         Other.LoadSettings_ = Copy
         Assert.Equal(Saved, String.Join("|", CType(Other.TagList_(), String(,)).Cast(Of String)))
         Assert.Equal(Copy, Other.FileName_)
+
+        ' The C line under a second station's group.
+        Dim Two As String = ProjectFile(102, "B¶Group 1'Cycle 1", "A¶Station 2,127.0.0.1,102,20,1,2000", "B¶Group 2'Cycle 1", "C¶Sub")
+        WithDialog(Sub() Other.LoadSettings_ = Two, Sub(Dialog) Dialog.Close())
+        Assert.Equal("Sub", Other.TreeView1.Nodes(1).Nodes(0).Nodes(0).Text)
     End Sub
 
     <Fact>
