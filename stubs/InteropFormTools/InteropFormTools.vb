@@ -1,5 +1,5 @@
 ' A stand-in for Microsoft.InteropFormTools, which no registry serves: only the members that
-' profinetcom (003_ProfinetCOM) calls, written from those calls.
+' profinetcom (Profinet_COM) calls, written from those calls.
 Imports Microsoft.Win32
 
 ''' <summary>

@@ -1,7 +1,0 @@
-''' <summary>
-''' The network-properties dialog that Network_Click (Profinet.2.vb) fills from the root node text
-''' and reads back after OK.
-''' </summary>
-Public Class NetProperties
-
-End Class
