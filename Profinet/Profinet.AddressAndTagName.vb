@@ -95,7 +95,6 @@ Partial Public Class Profinet
     ''' that number plus one. If nothing matches, it returns "Tag_1".
     ''' </summary>
     Public Function TagNameBul()
-        Dim TagNo As String
         Dim TagNo1 As Integer
         Dim TagNo2 As Integer
         Dim TagNo3 As Integer
@@ -163,22 +162,19 @@ Partial Public Class Profinet
             If TagNo1 >= TagNo3 Then
                 ' The + binds tighter than &, so the number is incremented before it is joined to
                 ' the text. For example, a highest number of 7 gives "Tag_8".
-                TagNo = "Tag_" & TagNo1 + 1
-                Return TagNo
+                Return "Tag_" & TagNo1 + 1
             End If
 
         End If
         If TagNo2 >= TagNo1 Then
             If TagNo2 >= TagNo3 Then
-                TagNo = "Tag_" & TagNo2 + 1
-                Return TagNo
+                Return "Tag_" & TagNo2 + 1
             End If
 
         End If
 
 
 
-        TagNo = "Tag_" & TagNo3 + 1
-        Return TagNo
+        Return "Tag_" & TagNo3 + 1
     End Function
 End Class

@@ -56,7 +56,6 @@ Partial Public Class Profinet
         DataGridView1.Rows.Clear()
         DataGridView2.Rows.Clear()
         TreeView1.Nodes.Clear()
-        FileName_ = ""
 
         FileName_ = OpenFileDialog1.FileName
 

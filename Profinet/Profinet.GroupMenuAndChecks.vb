@@ -258,7 +258,7 @@ hata:
                 tod = CDate(textt)
                 ' Fields are not zero-padded, so 08:05:07 becomes 8, 5 and 7 joined by AyracTime,
                 ' followed by the milliseconds in three digits, ".000".
-                Ret_Sayi = tod.Hour & AyracTime & tod.Minute & AyracTime & tod.Second & "." & Mid(tod.Millisecond.ToString("000"), 1, 3)
+                Ret_Sayi = tod.Hour & AyracTime & tod.Minute & AyracTime & tod.Second & "." & tod.Millisecond.ToString("000")
                 Return True
             Catch ex As Exception
                 Return False
@@ -326,8 +326,8 @@ hata:
             End Try
         Else
             ' An unlisted type name keeps this range of 0 to 1.
-            Low_ = CStr(0)
-            Hig_ = CStr(1)
+            Low_ = "0"
+            Hig_ = "1"
 
             If textt = "" Then Return False
             ' A trailing space, minus or plus is rejected before IsNumeric can accept it.
@@ -363,35 +363,35 @@ hata:
             End If
 
             If tip = "Usigned int8" Then
-                Low_ = CStr(0)
-                Hig_ = CStr(255)
+                Low_ = "0"
+                Hig_ = "255"
             End If
             If tip = "Signed int8" Then
-                Low_ = CStr(-128)
-                Hig_ = CStr(127)
+                Low_ = "-128"
+                Hig_ = "127"
             End If
             If tip = "Counter" Then
-                Low_ = CStr(0)
-                Hig_ = CStr(999)
+                Low_ = "0"
+                Hig_ = "999"
             End If
             If tip = "Usigned int16" Then
-                Low_ = CStr(0)
-                Hig_ = CStr(65535)
+                Low_ = "0"
+                Hig_ = "65535"
             End If
 
             If tip = "Signed int16" Then
-                Low_ = CStr(-32768)
-                Hig_ = CStr(32767)
+                Low_ = "-32768"
+                Hig_ = "32767"
             End If
 
             If tip = "Usigned int32" Then
-                Low_ = CStr(0)
-                Hig_ = CStr(4294967295)
+                Low_ = "0"
+                Hig_ = "4294967295"
             End If
 
             If tip = "Signed int32" Then
-                Low_ = CStr(-2147483648)
-                Hig_ = CStr(2147483647)
+                Low_ = "-2147483648"
+                Hig_ = "2147483647"
             End If
 
             If IsNumeric(textt) = True Then
@@ -418,7 +418,6 @@ FloatPoint_:
             If Mid(textt, textt.Length, 1) = "+" Then Return False
             If IsNumeric(textt) = True Then
                 Try
-                    Sonuc = 0
                     ' On success, Ret_Sayi holds the value as CSng reads it, not the text as
                     ' typed.
                     Sonuc = CSng(textt)

@@ -208,7 +208,7 @@ L2:             'Tag name
                     Me.DataGridView1.Rows(Error_Row).Cells(1).ErrorText = "Same Tag name detection!"
                 End If
 
-                Error_type = CStr(DataGridView1.Rows(Error_Row).Cells(2).Value)
+                Error_type = DataGridView1.Rows(Error_Row).Cells(2).Value
 
                 ' Only String rows fall through to the length section below. A String on a bit
                 ' address stops at the type error, and every other type ends at the Continue For
@@ -237,17 +237,17 @@ L2:             'Tag name
                     GoTo L4
 ' On success, the value integer_kontrol left in Ret_Sayi replaces the text. On failure, a per-type
 ' zero is built with the Ayrac and AyracTime separators.
-L3:                 If integer_kontrol(Error_type, CStr(DataGridView1.Rows(Error_Row).Cells(3).Value)) = False Then
+L3:                 If integer_kontrol(Error_type, DataGridView1.Rows(Error_Row).Cells(3).Value) = False Then
                         If Error_type = "Boolean" Then
                             Me.DataGridView1.Rows(Error_Row).Cells(3).Value = False
                         ElseIf Error_type = "Floatpoint" Then
-                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & CStr(Ayrac) & "0"
+                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & Ayrac & "0"
                         ElseIf Error_type = "Simatic Time" Then
-                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & CStr(AyracTime) & "0" & CStr(AyracTime) & "0.0"
+                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & AyracTime & "0" & AyracTime & "0.0"
                         ElseIf Error_type = "Time Of Day" Then
-                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & CStr(AyracTime) & "0" & CStr(AyracTime) & "0.0"
+                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & AyracTime & "0" & AyracTime & "0.0"
                         ElseIf Error_type = "Time" Then
-                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & CStr(AyracTime) & "0" & CStr(AyracTime) & "0" & CStr(AyracTime) & "0.0"
+                            Me.DataGridView1.Rows(Error_Row).Cells(3).Value = "0" & AyracTime & "0" & AyracTime & "0" & AyracTime & "0.0"
                         ElseIf Error_type = "Date" Then
                             Me.DataGridView1.Rows(Error_Row).Cells(3).Value = Now.ToShortDateString
                         Else
@@ -299,14 +299,12 @@ L4:
                 ' Start and write values longer than the length in cell 5 are cut to it. For
                 ' example, "HELLO" with length 3 becomes "HEL".
                 If Convert.ToString(Me.DataGridView1.Rows(Error_Row).Cells(3).Value).Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
-                    Dim veri As String = Mid(Me.DataGridView1.Rows(Error_Row).Cells(3).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
-                    Me.DataGridView1.Rows(Error_Row).Cells(3).Value = veri
+                    Me.DataGridView1.Rows(Error_Row).Cells(3).Value = Mid(Me.DataGridView1.Rows(Error_Row).Cells(3).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
                 End If
 
 
                 If Convert.ToString(Me.DataGridView1.Rows(Error_Row).Cells(4).Value).Length > Me.DataGridView1.Rows(Error_Row).Cells(5).Value Then
-                    Dim veri As String = Mid(Me.DataGridView1.Rows(Error_Row).Cells(4).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
-                    Me.DataGridView1.Rows(Error_Row).Cells(4).Value = veri
+                    Me.DataGridView1.Rows(Error_Row).Cells(4).Value = Mid(Me.DataGridView1.Rows(Error_Row).Cells(4).Value.ToString, 1, Me.DataGridView1.Rows(Error_Row).Cells(5).Value)
                 End If
 
             Next

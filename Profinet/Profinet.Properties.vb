@@ -146,8 +146,6 @@ Partial Public Class Profinet
 
             GroupGotur(TreeView1.SelectedNode.Text)
         End If
-        Dim TagCount As Integer = DataGridView2.RowCount - 1
-        If TagCount < 0 Then TagCount = 0
         Dim tagvalues(7, DataGridView2.RowCount - 1) As String
         For i As Integer = 0 To DataGridView2.RowCount - 1
             tagvalues(0, i) = DataGridView2.Rows(i).Cells(0).Value
@@ -349,9 +347,7 @@ Partial Public Class Profinet
             Else
                 If StatusStrip1.Visible = True Then SplitContainer1.Height = Me.Height - 25 - 22 Else SplitContainer1.Height =
                     Me.Height - 25
-                Dim pnt As New Point
-                pnt.Y = 25
-                SplitContainer1.Location = pnt
+                SplitContainer1.Location = New Point(0, 25)
             End If
         End Set
     End Property

@@ -341,15 +341,14 @@ Partial Public Class Profinet
             End If
         End If
 
-        ' Key characters 3, 24 and 22 are Ctrl+C, Ctrl+X and Ctrl+V. The string is converted to a
-        ' number for the comparison.
-        If Asc(e.KeyChar.ToString) = "3" Then
+        ' Key characters 3, 24 and 22 are Ctrl+C, Ctrl+X and Ctrl+V.
+        If Asc(e.KeyChar) = 3 Then
             CopyToolStripMenuItem.PerformClick()
         End If
-        If Asc(e.KeyChar.ToString) = "24" Then
+        If Asc(e.KeyChar) = 24 Then
             CutToolStripMenuItem.PerformClick()
         End If
-        If Asc(e.KeyChar.ToString) = "22" Then
+        If Asc(e.KeyChar) = 22 Then
             PasteToolStripMenuItem.PerformClick()
         End If
     End Sub

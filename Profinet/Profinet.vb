@@ -436,7 +436,6 @@ L1:
                     End If
                     ByteCounter += 2
                 Else
-                    ReadData = ""
                     For c As Integer = 1 To DataGridView2.Rows(RowNo_).Cells(13).Value
 
                         If ByteCounter >= BytCount Then GoTo Chıkıs
@@ -545,7 +544,7 @@ L1:
                     ElseIf DataGridView2.Rows(RowNo_).Cells(5).Value = "Date" Then
                         Dim dated As Date = #1/1/1990#
                         dated = dated.AddDays(BitConverter.ToUInt16(buffer, 2))
-                        ReadData = dated.ToShortDateString().ToString
+                        ReadData = dated.ToShortDateString()
 
                         ByteCounter += 2
 
@@ -689,8 +688,6 @@ GD:
         TreeView1.SelectedNode = Me.TreeView1.GetNodeAt(e.X, e.Y)
         Try
             If TreeView1.Nodes.Count > 0 Then
-                Dim select1 As String
-                select1 = TreeView1.SelectedNode.Text
                 SelectNode = TreeView1.SelectedNode.Level
             End If
 
@@ -715,7 +712,6 @@ GD:
                 AddGroup.Enabled = True
             End If
 
-            SplitAr = Split(TreeView1.SelectedNode.Text, "'")
             If TreeView1.SelectedNode.Level = 1 Then
 
                 Group.Visible = True

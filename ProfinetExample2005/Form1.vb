@@ -335,7 +335,7 @@ Public Class Form1
 
     Private Sub Profinet1_GenericErr_(ByVal sender As Object, ByVal Message As String) Handles Profinet1.GenericErr_
 
-        MsgBox(Message.ToString())
+        MsgBox(Message)
 
     End Sub
 

@@ -317,13 +317,12 @@ Partial Public Class profinetcom
             ' Only positive tag ids reach the inner control. For zero or a negative id the getter
             ' returns the text "0" without reading anything, so a host cannot tell that from a tag
             ' whose value really is 0.
-            If TagId > 0 Then Return Profinet1.Value_(CUInt(TagId))
-            Return CStr(0)
+            If TagId > 0 Then Return Profinet1.Value_(TagId)
+            Return "0"
         End Get
         Set(ByVal value As String)
-            ' The setter also forwards id 0, unlike the getter. Negative ids are dropped silently
-            ' because CUInt would throw on them, for example CUInt(-1).
-            If TagId >= 0 Then Profinet1.Value_(CUInt(TagId)) = value
+            ' The setter also forwards id 0, unlike the getter. Negative ids are dropped silently.
+            If TagId >= 0 Then Profinet1.Value_(TagId) = value
         End Set
     End Property
 
@@ -413,13 +412,10 @@ Partial Public Class profinetcom
     End Function
 
     Public Sub NotAvailableTagName(ByVal TagName As String)
-        Dim str As String = TagName
-        Dim arr As Array
         ' The incoming string is a list of tag names separated by character code 20. A single name
         ' with no separator becomes a one-element array, and an empty string becomes one empty
         ' element, not an empty array.
-        arr = str.Split(Chr(20))
-        Profinet1.NotAvailableTagName(arr)
+        Profinet1.NotAvailableTagName(TagName.Split(Chr(20)))
     End Sub
 
 
