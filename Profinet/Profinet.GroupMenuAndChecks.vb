@@ -278,18 +278,18 @@ hata:
                 ' Each field is scaled to milliseconds: days by 86400000, hours by 3600000,
                 ' minutes by 60000 and seconds by 1000. For example, 1:2:3:4 gives 86400000 +
                 ' 7200000 + 180000 + 4000 = 93784000.
-                time_ = CInt(CDbl(ayrac(0)) * &H5265C00)
+                time_ = CInt(CDbl(ayrac(0)) * 86400000)
                 If ayrac.Length > 1 Then
                     ' CInt throws once the total passes 2147483647 ms (about 24.8 days), and the
                     ' Catch turns that into False.
-                    time_ = CInt(time_ + CDbl(ayrac(1)) * &H36EE80)
+                    time_ = CInt(time_ + CDbl(ayrac(1)) * 3600000)
                 End If
                 If ayrac.Length > 2 Then
-                    time_ = CInt(time_ + CDbl(ayrac(2)) * &HEA60)
+                    time_ = CInt(time_ + CDbl(ayrac(2)) * 60000)
                 End If
                 If ayrac.Length > 3 Then
                     ayrac1 = Split(ayrac(3), ".")
-                    time_ = CInt(time_ + CDbl(ayrac1(0)) * &H3E8)
+                    time_ = CInt(time_ + CDbl(ayrac1(0)) * 1000)
                     If ayrac1.Length > 1 Then
                         ' The part after the dot is a fraction of a second, so 4.5 and 4.500 both
                         ' add 4500 and 4.005 adds 4005.

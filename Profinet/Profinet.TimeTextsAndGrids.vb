@@ -434,11 +434,11 @@ Partial Public Class Profinet
             YeniName.Add(DataGridView2.Rows.Item(y).Cells(4).Value)
         Next
         Dim AramaText As String = Orj_name
-Label1:
+Ara:
         If MainName.IndexOf(AramaText) = -1 AndAlso YeniName.IndexOf(AramaText) = -1 AndAlso _
             Array.IndexOf(NotAvaTagName, AramaText) = -1 Then Return AramaText
         Sec += 1
         AramaText = Orj_name & Sec
-        GoTo Label1
+        GoTo Ara
     End Function
 End Class

@@ -351,7 +351,7 @@ Bekle:
         Dim buffer(3) As Byte
         Dim BytCount As Integer
         Dim StartByte As Byte
-        Dim bitdatas As Boolean
+        Dim OkumaHata As Boolean
         Dim Deger As System.Collections.BitArray
         Dim bArr() As Byte
 
@@ -388,7 +388,7 @@ Bekle:
             QueryBytCount.Text = BytCount
             ConFault = False
 L1:
-            bitdatas = False
+            OkumaHata = False
             buffer(3) = Byt_Rcv(StartByte + ByteCounter)
 
             If DataGridView2.Rows(RowNo_).Cells(5).Value = "Boolean" Then
@@ -463,7 +463,7 @@ L1:
                     If buffer(3) < 10 Then
                         Counter = Hex(buffer(3))
                     Else
-                        bitdatas = True : GoTo Chıkıs
+                        OkumaHata = True : GoTo Chıkıs
                     End If
                     If buffer(2) < 16 Then
                         Counter = Counter & 0
@@ -509,11 +509,11 @@ L1:
                             ReadData = Ret_Sayi
 
                         Else
-                            bitdatas = True
+                            OkumaHata = True
                         End If
 
                     Catch ex As Exception
-                        bitdatas = True
+                        OkumaHata = True
                     End Try
                     ByteCounter += 2
 
@@ -559,7 +559,7 @@ Chıkıs:
                 QueryNo = 0
             End If
 
-            If bitdatas = False Then
+            If OkumaHata = False Then
                 LastGoodValueTime(RowNo_) = Now
                 If DataGridView2.Rows(RowNo_).Cells(6).Value <> ReadData Or ReadValueBlok(RowNo_) = True Then
                     If YazVar(YazSıra) Then
@@ -595,7 +595,7 @@ Geç:
 
                     DataGridView1.Rows(Senkron(RowNo_)).Cells(3).Value = ReadData
                     DataGridView1.Rows(Senkron(RowNo_)).HeaderCell.Value = (DataGridView2.Rows(RowNo_).HeaderCell.Value.ToString)
-                    If bitdatas = False Then
+                    If OkumaHata = False Then
                         If DataGridView1.Rows(Senkron(RowNo_)).DefaultCellStyle.BackColor = Color.Salmon Then DataGridView1.Rows(Senkron(RowNo_)).DefaultCellStyle.BackColor = Color.White
                     Else
                         DataGridView1.Rows(Senkron(RowNo_)).DefaultCellStyle.BackColor = Color.Salmon
